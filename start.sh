@@ -17,7 +17,6 @@ SQL
 PGPASSWORD=theatre psql -q -h 127.0.0.1 -U theatre -d theatre -v ON_ERROR_STOP=1 -f db/schema.sql
 dotnet build src/App.vbproj -nologo -v q
 nohup fastcgi-mono-server4 --applications=/:"$PWD/src" --socket=tcp:127.0.0.1:9088 >/tmp/theatredisplay-mono.log 2>&1 &
-sleep 1
 nginx -p "$PWD/" -c deploy/nginx.conf
 for i in $(seq 60); do curl -sf -o /dev/null http://127.0.0.1:8080/theatredisplay.aspx && break; sleep 1; done
 echo "http://127.0.0.1:8080/theatredisplay.aspx"
