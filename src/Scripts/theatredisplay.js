@@ -18,8 +18,9 @@ function setpageheight() {
 function setPageNationTVdisplay() {
     clearInterval(pageTimer);
     var rows = $('#tblThDisplay tbody tr').show();
-    var room = $('#divTHDisplayList').height() - $('#tblThDisplay thead').outerHeight();
-    var perPage = Math.max(1, Math.floor(room / (rows.first().outerHeight() || 1)));
+    var list = $('#divTHDisplayList');
+    var bottom = list.length ? list.offset().top + list.height() : 0;
+    var perPage = Math.max(1, rows.filter(function () { return $(this).offset().top + $(this).outerHeight() <= bottom; }).length);
     var page = 0;
     var show = function () { rows.hide().slice(page * perPage, (page + 1) * perPage).show(); };
     show();
