@@ -47,7 +47,9 @@ Public Class TheatreDisplayTests
 
     <Fact>
     Public Sub ListsTheSampleBookingsOfTheHospitalInSettings()
-        Dim table = List(Page())
+        Dim html = Page()
+        Dim table = List(html)
+        Assert.Contains("$(function(){$('#infodiv').hide();});", html)
         For Each name In {"Mary Jones", "John Smith", "A. B.", "Peter Green", "Sara White"}
             Assert.Contains(name, table)
         Next
@@ -97,6 +99,7 @@ Public Class TheatreDisplayTests
         request.Headers.Add("X-MicrosoftAjax", "Delta=true")
         Dim delta = Client.SendAsync(request).Result.Content.ReadAsStringAsync().Result
         Assert.Contains("|updatePanel|updPanel1|", delta)
+        Assert.Contains("setPageNationTVdisplay();", delta)
         Assert.Contains("class='THpdetl ClsRecovery'>In Recovery<", List(delta))
     End Sub
 
@@ -111,6 +114,7 @@ Public Class TheatreDisplayTests
         Finally
             Sql("ALTER FUNCTION displaytheatrestatus_tv_off(text, text) RENAME TO DisplayTheatreStatus_TV")
         End Try
+        Assert.DoesNotContain("$(function(){ShowError", html)
         Assert.Matches("ShowError\('Error','[^']*displaytheatrestatus_tv\(text, text\) does not exist'\)", html)
         Assert.Equal(linesBefore + 1, File.ReadAllLines(logFile).Length)
     End Sub
