@@ -8,7 +8,7 @@ CREATE TABLE theatrebooking (
     tbd_ptno text NOT NULL REFERENCES patient,
     tbd_thcode text NOT NULL REFERENCES theatre,
     tbd_status text NOT NULL REFERENCES theatrestatus,
-    tbc_shtname text NOT NULL DEFAULT 'N', -- 'Y': the screen shows the patient's short name
+    tbc_shtname text DEFAULT 'N', -- 'Y': the screen shows the patient's short name
     tbd_edddate time
 );
 

@@ -60,7 +60,7 @@ Partial Public Class TV_TheatreDisplay
                 ThCode = Request("ThCode")
             End If
             _dtTheatreStatus = TVDisplayBll.DisplayTheatreStatus_TV(HoCode, ThCode)  ''Calls Displaytheatre status sp
-            ' With no rows the list is not rebuilt and infodiv is not hidden.
+            ' With no rows the list is emptied and infodiv is not hidden.
             If (_dtTheatreStatus.Rows.Count > 0) Then  'ckecking if there are rows in datatable
                 _genFun.RunScript(Me, "$('#infodiv').hide();", True)
                 strvar += "<div id='divTHDisplayList' style='color:black;height:90vh;'>"
@@ -88,11 +88,11 @@ Partial Public Class TV_TheatreDisplay
                     End If
                     strvar += "</td>"
                     strvar += "<td>"
-                    strvar += "<div id='THptname'  class='THpNAME THpdetl'>"
                     If Not IsDBNull(_dtTheatreStatus.Rows(i)("ptname")) Then
+                        strvar += "<div id='THptname'  class='THpNAME THpdetl'>"
                         ' When tbc_shtname is "Y" the SHORTNAME column is shown in place of the
                         ' full name. This check runs only when ptname is not null.
-                        If _dtTheatreStatus.Rows(i)("tbc_shtname") <> "Y" Then
+                        If _dtTheatreStatus.Rows(i)("tbc_shtname").ToString() <> "Y" Then
                             strvar += HttpUtility.HtmlEncode(_dtTheatreStatus.Rows(i)("ptname").ToString())
                             strvar += "</div>"
                         Else
@@ -136,6 +136,8 @@ Partial Public Class TV_TheatreDisplay
                     ' The markup is assigned only after every row is built, so an exception part
                     ' way through the loop leaves the earlier content in place.
                     divItemSelection.InnerHtml = strvar.ToString()
+            Else
+                divItemSelection.InnerHtml = ""
             End If
             _genFun.RunScript(Me, "setpageheight();", True)
         Catch ex As Exception

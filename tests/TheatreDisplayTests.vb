@@ -21,7 +21,7 @@ Public Class TheatreDisplayTests
              INSERT INTO theatre VALUES (@p0, 'TST', 'Test Theatre');
              INSERT INTO patient VALUES (@p1, @p2, 'A. L.'), (@p3, 'Bob Stone', 'B. S.');
              INSERT INTO theatrebooking (tbd_ptno, tbd_thcode, tbd_status, tbc_shtname, tbd_edddate)
-             VALUES (@p1, @p0, 'W', 'N', '09:00'), (@p3, @p0, 'T', 'Y', '10:00')",
+             VALUES (@p1, @p0, 'W', NULL, '09:00'), (@p3, @p0, 'T', 'Y', '10:00')",
             "TT1", "T1", "Ann <Lee> & Co", "T2")
     End Sub
 
@@ -79,6 +79,7 @@ Public Class TheatreDisplayTests
 
     <Fact>
     Public Sub RowsShowShortNamesStatusClassesAndEncodedNames()
+        ' Ann's short-name flag is null: her full name shows.
         Dim table = List(Page("?HoCode=TST"))
         Assert.Contains(">B. S.<", table)
         Assert.DoesNotContain("Bob Stone", table)
@@ -92,15 +93,24 @@ Public Class TheatreDisplayTests
         Assert.DoesNotContain("ClsRecovery", html)
         Sql("UPDATE theatrebooking SET tbd_status = 'R' WHERE tbd_ptno = @p0", "T1")
         Dim field = Function(name As String) Regex.Match(html, "id=""" & name & """ value=""([^""]*)""").Groups(1).Value
-        Dim request As New HttpRequestMessage(HttpMethod.Post, "theatredisplay.aspx?HoCode=TST") With {
+        Dim refresh = Function()
+            Dim request As New HttpRequestMessage(HttpMethod.Post, "theatredisplay.aspx?HoCode=TST") With {
             .Content = New FormUrlEncodedContent(New Dictionary(Of String, String) From {
                 {"ScriptManger1", "updPanel1|btnrefreshs"}, {"__EVENTTARGET", "btnrefreshs"}, {"__EVENTARGUMENT", ""},
                 {"__VIEWSTATE", field("__VIEWSTATE")}, {"__EVENTVALIDATION", field("__EVENTVALIDATION")}, {"__ASYNCPOST", "true"}})}
-        request.Headers.Add("X-MicrosoftAjax", "Delta=true")
-        Dim delta = Client.SendAsync(request).Result.Content.ReadAsStringAsync().Result
+            request.Headers.Add("X-MicrosoftAjax", "Delta=true")
+            Return Client.SendAsync(request).Result.Content.ReadAsStringAsync().Result
+        End Function
+        Dim delta = refresh()
         Assert.Contains("|updatePanel|updPanel1|", delta)
         Assert.Contains("setPageNationTVdisplay();", delta)
         Assert.Contains("class='THpdetl ClsRecovery'>In Recovery<", List(delta))
+        ' When all patients have left, a refresh empties the list and leaves infodiv shown.
+        Sql("DELETE FROM theatrebooking WHERE tbd_thcode = @p0", "TT1")
+        delta = refresh()
+        Assert.Equal("", List(delta))
+        Assert.Contains("<div id=""infodiv"">No patients in theatre.</div>", delta)
+        Assert.DoesNotContain("$('#infodiv').hide();", delta)
     End Sub
 
     <Fact>
