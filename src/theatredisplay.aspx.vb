@@ -8,8 +8,6 @@ Partial Public Class TV_TheatreDisplay
     Inherits System.Web.UI.Page
 
     Private _genFun As New GenFunction()
-    Private _dt As New DataTable
-    Private _TVDisplayBll As New TVDisplaySystemBLL()
     Private needSound As Boolean = False
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -152,12 +150,6 @@ Partial Public Class TV_TheatreDisplay
     End Sub
 
     Protected Sub btnrefreshs_ServerClick(sender As Object, e As EventArgs) Handles btnrefreshs.ServerClick
-        Dim _refreshDt As New DataTable
-        Dim _T1 As New DataTable
-        Dim TempTable As New DataTable
-        Dim strvar As String = ""
-        Dim i As Integer = 0
-
         Try
             ' fillGrid catches and logs its own exceptions, so this Catch sees only failures from
             ' RunScript.
