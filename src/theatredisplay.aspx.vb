@@ -17,8 +17,7 @@ Partial Public Class TV_TheatreDisplay
             Try
                 fillGrid() 'refresh the complete information 
             Catch ex As Exception
-                Dim _logGenFun As New GenFunction
-                _logGenFun.AddToLogFile("Method : " &
+                _genFun.AddToLogFile("Method : " &
                             System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " &
                             ex.Message & " Exception Path : " &
                             System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
@@ -38,13 +37,13 @@ Partial Public Class TV_TheatreDisplay
         Dim strvar As String = ""
         Dim HoCode As String 'to get the hospitcode
         Dim i As Integer = 0
-        Dim _HospitalSettingsDto As New HospitalSettingsDto
+        Dim _HospitalSettingsDto As HospitalSettingsDto
         Dim _SetBLL As New SettingsBLL
         Dim ThCode As String = ""
         Try
             needSound = False
             Dim TVDisplayBll As New TVDisplaySystemBLL()
-            Dim _dtTheatreStatus As New DataTable()
+            Dim _dtTheatreStatus As DataTable
             _HospitalSettingsDto = _SetBLL.GetHospitalSettings()
             ' Only a missing HoCode falls back to the hospital setting. An empty HoCode value is
             ' passed on as it is.
@@ -133,7 +132,7 @@ Partial Public Class TV_TheatreDisplay
                     strvar += "</div>"
                     ' The markup is assigned only after every row is built, so an exception part
                     ' way through the loop leaves the earlier content in place.
-                    divItemSelection.InnerHtml = strvar.ToString()
+                    divItemSelection.InnerHtml = strvar
             Else
                 divItemSelection.InnerHtml = ""
             End If
